@@ -52,6 +52,7 @@ Public Class Main
                 Me.WindowState = FormWindowState.Minimized
                 Me.Close()
                 Ejecutar(ejecutable)
+                End
             Else
                 lblInfo.Text = "Actualizando Usos. Espere por favor..."
                 barProgreso.Value = 0
@@ -65,6 +66,7 @@ Public Class Main
             Me.WindowState = FormWindowState.Minimized
             Me.Close()
             Ejecutar(ejecutable)
+            End
         End Try
     End Sub
 
