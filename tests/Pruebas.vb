@@ -65,25 +65,19 @@ Public Class Pruebas
         Assert.Equal("una clave más larga", DesEncripta(Encripta("una clave más larga")))
     End Sub
 
-    <Fact>
-    Public Sub ProcesoActualizaLosFicherosMasViejosYLoAnota()
-        Preparar("1")
+    ' One row in logupdaterusos per replacement with logactivo 1, none with 0.
+    <Theory>
+    <InlineData("1", "1")>
+    <InlineData("0", "0")>
+    Public Sub ProcesoActualizaLosFicherosMasViejos(ByVal log As String, ByVal filas As String)
+        Preparar(log)
         Paquete()
         Call New Main().proceso()
         Assert.Equal("paquete", File.ReadAllText("viejo.exe"))
         Assert.Equal("viejo", File.ReadAllText("backup\viejo.exe"))
         Assert.Equal("propio", File.ReadAllText("nuevo.exe"))
         Assert.Equal("paquete", File.ReadAllText("falta.exe"))
-        Assert.Equal("1", ConsultaDato("select count(*) from logupdaterusos"))
-    End Sub
-
-    <Fact>
-    Public Sub ProcesoSinLogNoAnota()
-        Preparar("0")
-        Paquete()
-        Call New Main().proceso()
-        Assert.Equal("paquete", File.ReadAllText("viejo.exe"))
-        Assert.Equal("0", ConsultaDato("select count(*) from logupdaterusos"))
+        Assert.Equal(filas, ConsultaDato("select count(*) from logupdaterusos"))
     End Sub
 
     <Fact>

@@ -70,7 +70,6 @@ Public Class Recordset
     Private filas As New List(Of Object())
 
     Public Sub Open(ByVal source As String, ByVal conn As Connection)
-        ActiveConnection = conn
         Using cmd As New SqliteCommand(source, conn.Sqlite), lector As SqliteDataReader = cmd.ExecuteReader()
             While lector.Read()
                 Dim fila(lector.FieldCount - 1) As Object
