@@ -81,7 +81,7 @@ Public Class Main
         'Comando Extraer
         Dim str As String = "rar.exe x -y " & "temp" & "\" & comprimido & " temp"
         'extrae el comprimido
-        res = Shell(str, vbHide, True, 10000)
+        res = Shell(str, vbHide, True)
 
 
         For i = 0 To contadorlista - 1

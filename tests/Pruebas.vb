@@ -24,8 +24,10 @@ Public Class Pruebas
     End Sub
 
     ' The served package holds the three files dated fechaPaquete; viejo.exe is older, nuevo.exe newer.
-    Private Sub Paquete()
-        File.Copy(Path.Combine(binarios, "rar.exe"), "rar.exe")
+    ' rar.exe waits espera seconds before it extracts.
+    Private Sub Paquete(ByVal espera As Integer)
+        File.WriteAllText("rar.exe", "#!/bin/sh" & vbLf & "sleep " & espera & vbLf & "exec mono """ & Path.Combine(binarios, "rar.exe") & """ ""$@""" & vbLf)
+        Mono.Unix.Native.Syscall.chmod("rar.exe", Mono.Unix.Native.FilePermissions.S_IRWXU)
         Using zip = ZipFile.Open("servidor/usos.rar", ZipArchiveMode.Create)
             For Each nombre In {"viejo.exe", "nuevo.exe", "falta.exe"}
                 Dim entrada = zip.CreateEntry(nombre)
@@ -65,13 +67,15 @@ Public Class Pruebas
         Assert.Equal("una clave más larga", DesEncripta(Encripta("una clave más larga")))
     End Sub
 
-    ' One row in logupdaterusos per replacement with logactivo 1, none with 0.
+    ' One row in logupdaterusos per replacement with logactivo 1, none with 0; an extraction that
+    ' takes more than ten seconds is waited for.
     <Theory>
-    <InlineData("1", "1")>
-    <InlineData("0", "0")>
-    Public Sub ProcesoActualizaLosFicherosMasViejos(ByVal log As String, ByVal filas As String)
+    <InlineData("1", "1", 0)>
+    <InlineData("0", "0", 0)>
+    <InlineData("1", "1", 11)>
+    Public Sub ProcesoActualizaLosFicherosMasViejos(ByVal log As String, ByVal filas As String, ByVal espera As Integer)
         Preparar(log)
-        Paquete()
+        Paquete(espera)
         Call New Main().proceso()
         Assert.Equal("paquete", File.ReadAllText("viejo.exe"))
         Assert.Equal("viejo", File.ReadAllText("backup\viejo.exe"))
