@@ -222,9 +222,9 @@ Module Modulo
     End Sub
 
     Public Sub ConsultaSimple(ByVal consulta As String)
+        Dim conn As ADODB.Connection
         Try
             Dim cmd As ADODB.Command
-            Dim conn As ADODB.Connection
             conn = New ADODB.Connection
             Dim oraconection As String
             oraconection = "Provider=OraOLEDB.Oracle.1" & _
@@ -250,8 +250,10 @@ Module Modulo
                 .Execute()
             End With
 
-        Catch ex As System.Exception
+            conn.Close()
 
+        Catch ex As System.Exception
+            If conn IsNot Nothing AndAlso conn.State = ADODB.ObjectStateEnum.adStateOpen Then conn.Close()
         End Try
     End Sub
 
@@ -306,7 +308,7 @@ Module Modulo
             conn.Close()
 
         Catch ex As System.Exception
-
+            If conn IsNot Nothing AndAlso conn.State = ADODB.ObjectStateEnum.adStateOpen Then conn.Close()
         End Try
         Return respuesta
 

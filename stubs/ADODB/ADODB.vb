@@ -25,6 +25,11 @@ Public Enum LockTypeEnum
     adLockBatchOptimistic = 4
 End Enum
 
+Public Enum ObjectStateEnum
+    adStateClosed = 0
+    adStateOpen = 1
+End Enum
+
 Public Class Connection
     Public ConnectionString As String
     Public Mode As ConnectModeEnum
@@ -42,6 +47,13 @@ Public Class Connection
     Public Sub Close()
         Sqlite.Close()
     End Sub
+
+    Public ReadOnly Property State As ObjectStateEnum
+        Get
+            If Sqlite IsNot Nothing AndAlso Sqlite.State = ConnectionState.Open Then Return ObjectStateEnum.adStateOpen
+            Return ObjectStateEnum.adStateClosed
+        End Get
+    End Property
 End Class
 
 Public Class Command
