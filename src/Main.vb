@@ -148,14 +148,16 @@ Public Class Main
     End Sub
 
     Private Sub BackgroundWorker1_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles BackgroundWorker1.ProgressChanged
-        Do While barProgreso.Value < barProgreso.Maximum - (barProgreso.Maximum / contadorlista)
+        If barProgreso.Value < barProgreso.Maximum - (barProgreso.Maximum / contadorlista) Then
             barProgreso.Value = barProgreso.Value + (barProgreso.Maximum / contadorlista)
-        Loop
+        End If
     End Sub
 
     Private Sub BackgroundWorker1_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
         barProgreso.Value = 100
-        If accion = 1 Then
+        If e.Error IsNot Nothing Then
+            MessageBox.Show(e.Error.Message)
+        ElseIf accion = 1 Then
             MessageBox.Show("Restauración completada")
         Else
             MessageBox.Show("Actualización completada")
