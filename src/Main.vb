@@ -26,7 +26,7 @@ Public Class Main
 
     End Sub
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Continuar.Click
+    Private Sub Continuar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Continuar.Click
         Shell("C:\USOS\Usos.exe")
         Me.Close()
     End Sub
@@ -102,7 +102,7 @@ Public Class Main
         Next
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Reparar.Click
+    Private Sub Reparar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Reparar.Click
         Try
             Reparar.Enabled = False
             Continuar.Enabled = False
