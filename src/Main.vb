@@ -74,14 +74,13 @@ Public Class Main
     Public Sub proceso()
 
         ObtenerFichero(ip & comprimido, "temp" & "\" & comprimido)
-        Dim res As Integer
         Dim nombres As String
         Dim versionesng As String
         Dim versionlocal As String
         'Comando Extraer
         Dim str As String = "rar.exe x -y " & "temp" & "\" & comprimido & " temp"
         'extrae el comprimido
-        res = Shell(str, vbHide, True)
+        Shell(str, vbHide, True)
 
 
         For i = 0 To contadorlista - 1

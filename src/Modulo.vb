@@ -1,4 +1,3 @@
-Imports System.Security.Cryptography
 Imports System.Net
 Imports System.IO
 Module Modulo
@@ -125,8 +124,7 @@ Module Modulo
     End Function
 
     Public Sub Ejecutar(ByVal programa As String)
-        Dim RetVal As Integer
-        RetVal = Shell(programa, 2, 0) ' 2 parametro estilo de ventana y 0 no espera
+        Shell(programa, vbMinimizedFocus, False)
 
 
     End Sub
@@ -180,13 +178,10 @@ Module Modulo
     End Function
 
     Public Function obtenermac() As String
-        Dim ipGlobalProperties As System.Net.NetworkInformation.IPGlobalProperties = System.Net.NetworkInformation.IPGlobalProperties.GetIPGlobalProperties()
         Dim nics As System.Net.NetworkInformation.NetworkInterface() = System.Net.NetworkInformation.NetworkInterface.GetAllNetworkInterfaces()
         Dim adaptador As System.Net.NetworkInformation.NetworkInterface
-        Dim propiedadesIP As System.Net.NetworkInformation.IPInterfaceProperties
         obtenermac = ""
         For Each adaptador In nics
-            propiedadesIP = adaptador.GetIPProperties()
             obtenermac = adaptador.GetPhysicalAddress().ToString
             Exit For
         Next adaptador
@@ -212,9 +207,7 @@ Module Modulo
     End Function
 
     Public Function obtenerequipo() As String
-        Dim cadena As String = ""
-        cadena = SystemInformation.ComputerName()
-        Return cadena
+        Return SystemInformation.ComputerName()
     End Function
 
     Public Sub escribelog(ByVal evento As String)
