@@ -287,13 +287,13 @@ Module Modulo
                 .CursorLocation = ADODB.CursorLocationEnum.adUseClient
                 .CursorType = ADODB.CursorTypeEnum.adOpenStatic
                 .LockType = ADODB.LockTypeEnum.adLockBatchOptimistic
-                .Open((consulta), conn)
+                .Open(consulta, conn)
                 .ActiveConnection = Nothing
                 If Not .EOF Then
 
                     'obtenemos el dato de la primera columna
 
-                    respuesta = (.Fields(0).Value)
+                    respuesta = .Fields(0).Value
 
                 End If
             End With
