@@ -20,8 +20,6 @@ Public Class Main
         'Si la opcion del programa es cero entonces se verifica si existe actualizacion
         If opciones = "0" Then
             BotonActualizar()
-        Else
-
         End If
 
     End Sub
@@ -153,7 +151,7 @@ Public Class Main
     End Sub
 
     Private Sub BackgroundWorker1_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
-        barProgreso.Value = 100
+        barProgreso.Value = barProgreso.Maximum
         If e.Error IsNot Nothing Then
             MessageBox.Show(e.Error.Message)
         ElseIf accion = 1 Then
