@@ -215,7 +215,7 @@ Module Modulo
     End Sub
 
     Public Sub ConsultaSimple(ByVal consulta As String)
-        Dim conn As ADODB.Connection
+        Dim conn As ADODB.Connection = Nothing
         Try
             Dim cmd As ADODB.Command
             conn = New ADODB.Connection
@@ -252,7 +252,7 @@ Module Modulo
 
     Public Function ConsultaDato(ByVal consulta As String) As String
         Dim cmd As ADODB.Command
-        Dim conn As ADODB.Connection
+        Dim conn As ADODB.Connection = Nothing
         Dim rs As New ADODB.Recordset
         Dim respuesta As String = ""
 
